@@ -36,3 +36,12 @@ LATERAL (SELECT right(jan,2)::int p) x WHERE p % 2 = 0;
 INSERT INTO sitzm VALUES (1,1,'4901234500003',20261210,-2,-19800);
 INSERT INTO idotz VALUES (1,1,'4901234500001',20261201,-2),(1,2,'4901234500001',20261201,2),
 (1,3,'4901234500007',20261208,-1),(1,4,'4901234500007',20261208,1);
+-- sales 20261111 (i = 0) .. 20261215 (i = 34): each category sells on every 4th day per store, and
+-- stores 1 and 2 sell every product on 20261215. Quantity = weight x (1..3); the weight is 1..4 by
+-- position in the category, reversed from 20261214 on; every 11th row is sold at 10% off.
+INSERT INTO urtzm SELECT 1, tenpo, jan, d, k, k * gedai, k * baika,
+CASE WHEN (i + p + tenpo) % 11 = 0 THEN round(k * baika * 0.9) ELSE k * baika END
+FROM syohn, generate_series(0, 34) i, LATERAL (SELECT right(jan,2)::int p) a,
+LATERAL (SELECT to_char(date '2026-11-11' + i, 'YYYYMMDD')::int d,
+ CASE WHEN i >= 33 THEN 4 - (p - 1) % 4 ELSE (p - 1) % 4 + 1 END * (1 + (i + tenpo) % 3) k) b
+WHERE (i + bumon / 10 * 2 + tenpo) % 4 = 0 OR (i = 34 AND tenpo <= 2);

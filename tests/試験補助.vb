@@ -1,0 +1,116 @@
+Imports System.Reflection
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+'************************************************************************************************
+'　機能　　　：試験補助　プログラムを Main と同じく起動し、開いている画面へタイマーから操作する
+'************************************************************************************************
+Public Module 試験補助
+    Private mdicInit As Dictionary(Of FieldInfo, Object)
+
+    '************************************************************************************************
+    '　機能　　　：起動（各手順は UI スレッドで 100ms 毎に呼ばれ、True を返すと次へ進む）
+    '************************************************************************************************
+    Public Sub sub起動(ByVal ParamArray steps() As Func(Of Boolean))
+        Dim objErr As Exception = Nothing
+        Dim intStep As Integer = 0
+        Dim th As New Threading.Thread(
+            Sub()
+                Try
+                    Call sub共通初期化()
+                    Dim tmr As New Timer With {.Interval = 100}
+                    AddHandler tmr.Tick,
+                        Sub()
+                            Try
+                                If intStep < steps.Length AndAlso steps(intStep)() Then intStep += 1
+                            Catch ex As Exception
+                                objErr = ex
+                                intStep = steps.Length + 1
+                                For Each frm As Form In Application.OpenForms.Cast(Of Form).Reverse.ToList
+                                    frm.Close()
+                                Next
+                            End Try
+                        End Sub
+                    tmr.Start()
+                    Application.Run(New mFrmSK5999)
+                    tmr.Stop()
+                Catch ex As Exception
+                    objErr = ex
+                End Try
+            End Sub)
+        th.IsBackground = True
+        th.SetApartmentState(Threading.ApartmentState.STA)
+        th.Start()
+        Assert.True(th.Join(180000), "時間切れ：手順 " & intStep)
+        If objErr IsNot Nothing Then Throw New Exception("手順 " & intStep, objErr)
+        Assert.Equal(steps.Length, intStep)
+    End Sub
+
+    '　共通変数を初期値へ戻し、表・画面は新しく作る（FormClosed が Nothing にするため）
+    Private Sub sub共通初期化()
+        Dim strIni As String = gstr初期設定
+        Dim fields() As FieldInfo = GetType(mdlSK5999).GetFields().Where(Function(f) Not f.IsLiteral).ToArray
+        If mdicInit Is Nothing Then mdicInit = fields.ToDictionary(Function(f) f, Function(f) f.GetValue(Nothing))
+        For Each f As FieldInfo In fields
+            Dim obj As Object = mdicInit(f)
+            If TypeOf obj Is DataTable OrElse TypeOf obj Is Form Then obj = Activator.CreateInstance(f.FieldType)
+            f.SetValue(Nothing, obj)
+        Next
+    End Sub
+
+    '************************************************************************************************
+    '　機能　　　：最前面の画面（型 T、表示中のもの）。無ければ Nothing
+    '************************************************************************************************
+    Public Function fnc画面(Of T As Form)() As T
+        Return Application.OpenForms.OfType(Of T).LastOrDefault(Function(f) f.Visible)
+    End Function
+
+    '************************************************************************************************
+    '　機能　　　：表示中のメッセージボックスの本文。無ければ Nothing
+    '************************************************************************************************
+    Public Function fncメッセージ() As String
+        For Each frm As Form In Application.OpenForms
+            If frm.GetType.Name = "MessageBoxForm" AndAlso frm.Visible Then
+                Return CStr(frm.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm))
+            End If
+        Next
+        Return Nothing
+    End Function
+
+    '************************************************************************************************
+    '　機能　　　：メッセージボックスが出ていれば本文を返して閉じる（OK を押すのと同じ）
+    '************************************************************************************************
+    Public Function fncメッセージ閉じる(ByRef strMsg As String) As Boolean
+        strMsg = fncメッセージ()
+        If strMsg Is Nothing Then Return False
+        Application.OpenForms.Cast(Of Form).Last(Function(f) f.GetType.Name = "MessageBoxForm").Close()
+        Return True
+    End Function
+
+    '************************************************************************************************
+    '　機能　　　：画面へキーを送る（人が押すのと同じくフォーカスのあるコントロールへ）
+    '************************************************************************************************
+    Public Sub subキー(ByVal frm As Form, ByVal keyData As Keys)
+        frm.Activate()
+        SendKeys.SendWait(KeysToSendKeys(keyData))
+    End Sub
+
+    Private Function KeysToSendKeys(ByVal keyData As Keys) As String
+        Dim strKey As String = "{" & (keyData And Keys.KeyCode).ToString.ToUpper & "}"
+        If (keyData And Keys.Shift) = Keys.Shift Then strKey = "+" & strKey
+        Return strKey
+    End Function
+
+    '　プログラムが読む初期設定ファイル（Application.StartupPath は試験ホストのフォルダ：試験出力の INI を初回に写す）
+    Private mblnIni As Boolean
+    Public ReadOnly Property gstr初期設定 As String
+        Get
+            Dim strIni As String = IO.Path.Combine(Application.StartupPath, "INI")
+            If Not mblnIni Then
+                IO.Directory.CreateDirectory(strIni)
+                IO.File.Copy(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(mFrmSK5999).Assembly.Location), "INI", "初期設定.xml"), IO.Path.Combine(strIni, "初期設定.xml"), True)
+                mblnIni = True
+            End If
+            Return IO.Path.Combine(strIni, "初期設定.xml")
+        End Get
+    End Property
+End Module
