@@ -20,14 +20,17 @@ Public Class clsマスタ
             Dim cmd As New OracleCommand(mstrSQL, mcnnMate)
             cmd.Parameters.AddWithValue("kaisya", mintKAISYA)
             Dim drd As OracleDataReader = cmd.ExecuteReader()
-            While drd.Read()
-                Dim dRow As DataRow = dtb.NewRow()
-                For I As Integer = 0 To drd.FieldCount - 1
-                    dRow(I) = drd.GetValue(I)
-                Next
-                dtb.Rows.Add(dRow)
-            End While
-            drd.Close()
+            Try
+                While drd.Read()
+                    Dim dRow As DataRow = dtb.NewRow()
+                    For I As Integer = 0 To drd.FieldCount - 1
+                        dRow(I) = drd.GetValue(I)
+                    Next
+                    dtb.Rows.Add(dRow)
+                End While
+            Finally
+                drd.Close()
+            End Try
             Return True
         Catch ex As Exception
             Call mobjcommDB.psbログ出力ERR(gstrPGMID, mstrSQL, ex)

@@ -427,6 +427,7 @@ Public Class mFrmSK5999
         ' releases the shared objects.
         obj.ShowDialog()
 
+        Me.Enabled = True                               ' Mono は無効のフォームを閉じないため
         Me.Close()
         obj = Nothing
 

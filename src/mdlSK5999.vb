@@ -112,9 +112,9 @@ Public Module mdlSK5999
     Public gobjTenpo As New clsマスタ(" SELECT tenpo, name FROM tenpo WHERE kaisya = :kaisya ORDER BY tenpo ")
     Public gobjDbnri As New clsマスタ
     Public gobjBunri As New clsマスタ
-    Public gobjBumon As New clsマスタ(" SELECT bumon, name FROM bumon WHERE kaisya = :kaisya ORDER BY bumon ")
+    Public gobjBumon As New clsマスタ(" SELECT code, name FROM bumon WHERE kaisya = :kaisya ORDER BY code ")
     Public gobjTanto As New clsマスタ(" SELECT tanto, name FROM tanto WHERE kaisya = :kaisya ORDER BY tanto ")
-    Public gobjSiire As New clsマスタ(" SELECT siire, name FROM siire WHERE kaisya = :kaisya ORDER BY siire ")
+    Public gobjSiire As New clsマスタ(" SELECT code, name FROM siire WHERE kaisya = :kaisya ORDER BY code ")
     Public gobjMaker As New clsマスタ
     Public gobjSyohn As New clsマスタ
     Public gobjKmf As New clsマスタ

@@ -31,7 +31,7 @@ Public Class 共通Tests
     <Fact>
     Public Sub 初期設定の読込みと書戻し()
         Dim obj As New clsCommDB With {.mstrPATH = IO.Path.GetDirectoryName(IO.Path.GetDirectoryName(gstr初期設定))}
-        Dim strSave As String = IO.File.ReadAllText(gstr初期設定)
+        Dim bytSave() As Byte = IO.File.ReadAllBytes(gstr初期設定)
         Try
             Assert.True(obj.pfc共通開始(Nothing))
             Assert.Equal("99999", obj.Xml初期設定.Xml処理店舗)
@@ -44,7 +44,7 @@ Public Class 共通Tests
             objRead.mstrPATH = "/nonexistent"
             Assert.False(objRead.pfc共通開始(Nothing))
         Finally
-            IO.File.WriteAllText(gstr初期設定, strSave)
+            IO.File.WriteAllBytes(gstr初期設定, bytSave)
         End Try
     End Sub
 
@@ -70,11 +70,7 @@ Public Class 共通Tests
                     Assert.Equal(3, gdtbBumon.Rows.Count)
                     Assert.NotNull(gdtbTanto.Rows.Find(42L))
                     Assert.True(gdtbsname.Select("MAIN = 1303").Length = 4)
-                    For Each f As Form In Application.OpenForms.Cast(Of Form).Reverse.ToList
-                        If f IsNot frm AndAlso Not TypeOf f Is mFrmSK5999 Then f.Close()
-                    Next
-                    frm.Close()
                     Return True
-                End Function)
+                End Function, AddressOf fnc全画面閉じる)
     End Sub
 End Class

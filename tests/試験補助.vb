@@ -17,17 +17,18 @@ Public Module 試験補助
             Sub()
                 Try
                     Call sub共通初期化()
+                    Application.SetUnhandledExceptionMode(UnhandledExceptionMode.ThrowException)
                     Dim tmr As New Timer With {.Interval = 100}
                     AddHandler tmr.Tick,
                         Sub()
                             Try
-                                If intStep < steps.Length AndAlso steps(intStep)() Then intStep += 1
+                                If objErr IsNot Nothing Then
+                                    fnc全画面閉じる()                   ' 失敗後は最前面の画面から順に閉じる
+                                ElseIf intStep < steps.Length AndAlso steps(intStep)() Then
+                                    intStep += 1
+                                End If
                             Catch ex As Exception
                                 objErr = ex
-                                intStep = steps.Length + 1
-                                For Each frm As Form In Application.OpenForms.Cast(Of Form).Reverse.ToList
-                                    frm.Close()
-                                Next
                             End Try
                         End Sub
                     tmr.Start()
@@ -40,7 +41,7 @@ Public Module 試験補助
         th.IsBackground = True
         th.SetApartmentState(Threading.ApartmentState.STA)
         th.Start()
-        Assert.True(th.Join(180000), "時間切れ：手順 " & intStep)
+        Assert.True(th.Join(120000), "時間切れ：手順 " & intStep)
         If objErr IsNot Nothing Then Throw New Exception("手順 " & intStep, objErr)
         Assert.Equal(steps.Length, intStep)
     End Sub
@@ -56,6 +57,16 @@ Public Module 試験補助
             f.SetValue(Nothing, obj)
         Next
     End Sub
+
+    '************************************************************************************************
+    '　機能　　　：最前面の画面を閉じる（1回に1画面）。最後の画面（範囲画面）を閉じた時 True
+    '************************************************************************************************
+    Public Function fnc全画面閉じる() As Boolean
+        Dim frms As List(Of Form) = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso Not TypeOf f Is mFrmSK5999).ToList
+        If frms.Count = 0 Then Return True
+        frms.Last.Close()
+        Return frms.Count = 1
+    End Function
 
     '************************************************************************************************
     '　機能　　　：最前面の画面（型 T、表示中のもの）。無ければ Nothing
