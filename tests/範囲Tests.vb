@@ -1,0 +1,181 @@
+Imports SK5999.Frmプリント範囲
+'************************************************************************************************
+'　機能　　　：プリント範囲画面（店舗選択・入力チェック・中止・担当者変更）の試験
+'************************************************************************************************
+Public Class 範囲Tests
+    Private Function fnc範囲() As mFrmプリント範囲
+        Return fnc画面(Of mFrmプリント範囲)()
+    End Function
+
+    '　開いている画面でキーを押す（Return は確定ボタン、Tab は次の項目へ。手順を戻してから押す：モーダル画面の中でも次へ進めるように）
+    Private Function fncキー(Of T As Form)(ByVal key As Keys) As Func(Of Boolean)
+        Return Function()
+                   Dim frm As T = fnc画面(Of T)()
+                   If frm Is Nothing OrElse fncメッセージ() IsNot Nothing Then Return False
+                   If TypeOf frm Is mFrmプリント範囲 AndAlso fnc画面(Of mFrm選択)() IsNot Nothing Then Return False
+                   frm.BeginInvoke(New MethodInvoker(
+                       Sub()
+                           If key = Keys.Return Then
+                               CType(frm.AcceptButton, Button).PerformClick()
+                           ElseIf key = Keys.Tab Then
+                               frm.SelectNextControl(frm.ActiveControl, True, True, True, True)
+                           Else
+                               GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {New KeyEventArgs(key)})
+                           End If
+                       End Sub))
+                   Return True
+               End Function
+    End Function
+
+    '　店舗選択画面で行をチェックして確定
+    Private Function fnc店舗確定(ByVal ParamArray intRow() As Integer) As Func(Of Boolean)
+        Return Function()
+                   Dim frm = fnc画面(Of mFrm店舗選択)()
+                   If frm Is Nothing Then Return False
+                   For Each I As Integer In intRow
+                       frm.lst選択.SetItemChecked(I, True)
+                   Next
+                   Return fncキー(Of mFrm店舗選択)(Keys.Return)()
+               End Function
+    End Function
+
+    '　メッセージボックスの本文を確かめて閉じる
+    Private Function fncメッセージ確認(ByVal strMsg As String) As Func(Of Boolean)
+        Return Function()
+                   Dim str As String = Nothing
+                   If Not fncメッセージ閉じる(str) Then Return False
+                   Assert.Equal(strMsg, str)
+                   Return True
+               End Function
+    End Function
+
+    <Fact>
+    Public Sub 店舗未選択のF5は拒否され選択画面が開く()
+        sub起動(fnc店舗確定(),
+                fncキー(Of mFrmプリント範囲)(Keys.F5),
+                fncメッセージ確認("店舗が選択されていません。"),
+                Function()
+                    Dim frm = fnc画面(Of mFrm店舗選択)()
+                    If frm Is Nothing Then Return False
+                    Assert.Equal(4, frm.mintTenpo_Max)
+                    Assert.Equal("00003  北町店  (G2)", frm.lst選択.Items(2))
+                    Return True
+                End Function,
+                fnc店舗確定(0),
+                Function()
+                    If fnc画面(Of mFrm店舗選択)() IsNot Nothing Then Return False
+                    Assert.True(fnc範囲().gFrm店舗選択.mudtTENPO_SET(0).blnTSEL)
+                    Assert.False(fnc範囲().gFrm店舗選択.mudtTENPO_SET(1).blnTSEL)
+                    Return True
+                End Function,
+                fncキー(Of mFrmプリント範囲)(Keys.F1))
+    End Sub
+
+    <Fact>
+    Public Sub 二つのグループの店舗は拒否され選択が残る()
+        sub起動(fnc店舗確定(0, 2),
+                Function()
+                    Dim frm = fnc範囲()
+                    If frm Is Nothing OrElse fnc画面(Of mFrm店舗選択)() IsNot Nothing Then Return False
+                    Assert.True(frm.gFrm店舗選択.mudtGROUP_SET(1).blnGSEL And frm.gFrm店舗選択.mudtGROUP_SET(2).blnGSEL)
+                    Return True
+                End Function,
+                fncキー(Of mFrmプリント範囲)(Keys.F5),
+                fncメッセージ確認("店舗グループは一つだけです。"),
+                Function()
+                    Dim frm = fnc画面(Of mFrm店舗選択)()
+                    If frm Is Nothing Then Return False
+                    Assert.Equal({True, False, True, False}, Enumerable.Range(0, 4).Select(Function(I) frm.lst選択.GetItemChecked(I)).ToArray)
+                    Return True
+                End Function,
+                fnc店舗確定(),
+                fncキー(Of mFrmプリント範囲)(Keys.F1))
+    End Sub
+
+    <Fact>
+    Public Sub 誤った日付はエラーとなりF5は拒否される()
+        sub起動(fnc店舗確定(0),
+                Function()
+                    Dim frm = fnc範囲()
+                    If frm Is Nothing OrElse fnc画面(Of mFrm店舗選択)() IsNot Nothing Then Return False
+                    frm.txt日付From.Focus()
+                    frm.txt日付From.Text = "20261340"
+                    Return fncキー(Of mFrmプリント範囲)(Keys.Tab)()
+                End Function,
+                Function()
+                    Dim frm = fnc範囲()
+                    Assert.True(frm.mblnERR_On)
+                    Assert.True(frm.txt日付From.Focused)
+                    Assert.Equal("基準年月日を設定してください。", frm.CntFP.mcntFPstrMsg)
+                    Return True
+                End Function,
+                fncキー(Of mFrmプリント範囲)(Keys.F5),
+                Function()
+                    Dim frm = fnc範囲()
+                    If frm.CntFP.mcntFPstrMsg <> "エラーによりFunction処理禁止です。" Then Return False
+                    Assert.Null(fncメッセージ())
+                    Assert.Null(fnc画面(Of mFrm選択)())
+                    frm.txt日付From.Text = "20261203"
+                    Return fncキー(Of mFrmプリント範囲)(Keys.Tab)()
+                End Function,
+                Function()
+                    Dim frm = fnc範囲()
+                    Assert.False(frm.mblnERR_On)
+                    Assert.Equal("2026/12/03", frm.txt日付From.Text)
+                    Return True
+                End Function,
+                fncキー(Of mFrmプリント範囲)(Keys.F1))
+    End Sub
+
+    <Fact>
+    Public Sub F3で初期値に戻る()
+        sub起動(fnc店舗確定(),
+                Function()
+                    Dim frm = fnc範囲()
+                    If frm Is Nothing OrElse fnc画面(Of mFrm店舗選択)() IsNot Nothing Then Return False
+                    frm.txtレポートFrom.Text = "50"
+                    frm.txt季節To.Text = "5"
+                    frm.txt日付From.Text = "2026/12/01"
+                    frm.mblnERR_On = True
+                    Return True
+                End Function,
+                fncキー(Of mFrmプリント範囲)(Keys.F3),
+                fnc店舗確定(),
+                Function()
+                    Dim frm = fnc範囲()
+                    If frm Is Nothing OrElse fnc画面(Of mFrm店舗選択)() IsNot Nothing Then Return False
+                    Assert.Equal("0", frm.txtレポートFrom.Text)
+                    Assert.Equal("9", frm.txt季節To.Text)
+                    Assert.Equal(Format(gintSTART_Date, "0000/00/00"), frm.txt日付From.Text)
+                    Assert.Equal("店舗選択", frm.txt店舗From.Text)
+                    Assert.False(frm.mblnERR_On)
+                    Return True
+                End Function,
+                fncキー(Of mFrmプリント範囲)(Keys.F1))
+    End Sub
+
+    <Fact>
+    Public Sub 担当者変更は終了時に保存される()
+        Dim bytSave() As Byte = IO.File.ReadAllBytes(gstr初期設定)
+        Try
+            sub起動(fnc店舗確定(),
+                    fncキー(Of mFrmプリント範囲)(Keys.Shift Or Keys.F1),
+                    Function()
+                        Dim frm = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "担当者" And f.Visible)
+                        If frm Is Nothing Then Return False
+                        frm.Controls(0).Text = "42"
+                        Return fncキー(Of Form)(Keys.Return)()
+                    End Function,
+                    Function()
+                        Dim frm = fnc範囲()
+                        If frm.glngIni担当者 <> 42 Then Return False
+                        Assert.Equal("00042", frm.CntHP.mcntHP_NAME(8))
+                        Return True
+                    End Function,
+                    fncキー(Of mFrmプリント範囲)(Keys.F1))
+            Assert.Contains("<Xml担当者>00042</Xml担当者>", IO.File.ReadAllText(gstr初期設定, Text.Encoding.GetEncoding("Shift_JIS")))
+        Finally
+            IO.File.WriteAllBytes(gstr初期設定, bytSave)
+        End Try
+    End Sub
+End Class
