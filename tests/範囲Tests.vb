@@ -7,51 +7,9 @@ Public Class 範囲Tests
         Return fnc画面(Of mFrmプリント範囲)()
     End Function
 
-    '　開いている画面でキーを押す（Return は確定ボタン、Tab は次の項目へ。手順を戻してから押す：モーダル画面の中でも次へ進めるように）
-    Private Function fncキー(Of T As Form)(ByVal key As Keys) As Func(Of Boolean)
-        Return Function()
-                   Dim frm As T = fnc画面(Of T)()
-                   If frm Is Nothing OrElse fncメッセージ() IsNot Nothing Then Return False
-                   If TypeOf frm Is mFrmプリント範囲 AndAlso fnc画面(Of mFrm選択)() IsNot Nothing Then Return False
-                   frm.BeginInvoke(New MethodInvoker(
-                       Sub()
-                           If key = Keys.Return Then
-                               CType(frm.AcceptButton, Button).PerformClick()
-                           ElseIf key = Keys.Tab Then
-                               frm.SelectNextControl(frm.ActiveControl, True, True, True, True)
-                           Else
-                               GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {New KeyEventArgs(key)})
-                           End If
-                       End Sub))
-                   Return True
-               End Function
-    End Function
-
-    '　店舗選択画面で行をチェックして確定
-    Private Function fnc店舗確定(ByVal ParamArray intRow() As Integer) As Func(Of Boolean)
-        Return Function()
-                   Dim frm = fnc画面(Of mFrm店舗選択)()
-                   If frm Is Nothing Then Return False
-                   For Each I As Integer In intRow
-                       frm.lst選択.SetItemChecked(I, True)
-                   Next
-                   Return fncキー(Of mFrm店舗選択)(Keys.Return)()
-               End Function
-    End Function
-
-    '　メッセージボックスの本文を確かめて閉じる
-    Private Function fncメッセージ確認(ByVal strMsg As String) As Func(Of Boolean)
-        Return Function()
-                   Dim str As String = Nothing
-                   If Not fncメッセージ閉じる(str) Then Return False
-                   Assert.Equal(strMsg, str)
-                   Return True
-               End Function
-    End Function
-
     <Fact>
     Public Sub 店舗未選択のF5は拒否され選択画面が開く()
-        sub起動(fnc店舗確定(),
+        sub起動(fnc選択確定(Of mFrm店舗選択)(),
                 fncキー(Of mFrmプリント範囲)(Keys.F5),
                 fncメッセージ確認("店舗が選択されていません。"),
                 Function()
@@ -61,7 +19,7 @@ Public Class 範囲Tests
                     Assert.Equal("00003  北町店  (G2)", frm.lst選択.Items(2))
                     Return True
                 End Function,
-                fnc店舗確定(0),
+                fnc選択確定(Of mFrm店舗選択)(0),
                 Function()
                     If fnc画面(Of mFrm店舗選択)() IsNot Nothing Then Return False
                     Assert.True(fnc範囲().gFrm店舗選択.mudtTENPO_SET(0).blnTSEL)
@@ -73,7 +31,7 @@ Public Class 範囲Tests
 
     <Fact>
     Public Sub 二つのグループの店舗は拒否され選択が残る()
-        sub起動(fnc店舗確定(0, 2),
+        sub起動(fnc選択確定(Of mFrm店舗選択)(0, 2),
                 Function()
                     Dim frm = fnc範囲()
                     If frm Is Nothing OrElse fnc画面(Of mFrm店舗選択)() IsNot Nothing Then Return False
@@ -88,13 +46,13 @@ Public Class 範囲Tests
                     Assert.Equal({True, False, True, False}, Enumerable.Range(0, 4).Select(Function(I) frm.lst選択.GetItemChecked(I)).ToArray)
                     Return True
                 End Function,
-                fnc店舗確定(),
+                fnc選択確定(Of mFrm店舗選択)(),
                 fncキー(Of mFrmプリント範囲)(Keys.F1))
     End Sub
 
     <Fact>
     Public Sub 誤った日付はエラーとなりF5は拒否される()
-        sub起動(fnc店舗確定(0),
+        sub起動(fnc選択確定(Of mFrm店舗選択)(0),
                 Function()
                     Dim frm = fnc範囲()
                     If frm Is Nothing OrElse fnc画面(Of mFrm店舗選択)() IsNot Nothing Then Return False
@@ -129,7 +87,7 @@ Public Class 範囲Tests
 
     <Fact>
     Public Sub F3で初期値に戻る()
-        sub起動(fnc店舗確定(),
+        sub起動(fnc選択確定(Of mFrm店舗選択)(),
                 Function()
                     Dim frm = fnc範囲()
                     If frm Is Nothing OrElse fnc画面(Of mFrm店舗選択)() IsNot Nothing Then Return False
@@ -140,7 +98,7 @@ Public Class 範囲Tests
                     Return True
                 End Function,
                 fncキー(Of mFrmプリント範囲)(Keys.F3),
-                fnc店舗確定(),
+                fnc選択確定(Of mFrm店舗選択)(),
                 Function()
                     Dim frm = fnc範囲()
                     If frm Is Nothing OrElse fnc画面(Of mFrm店舗選択)() IsNot Nothing Then Return False
@@ -158,7 +116,7 @@ Public Class 範囲Tests
     Public Sub 担当者変更は終了時に保存される()
         Dim bytSave() As Byte = IO.File.ReadAllBytes(gstr初期設定)
         Try
-            sub起動(fnc店舗確定(),
+            sub起動(fnc選択確定(Of mFrm店舗選択)(),
                     fncキー(Of mFrmプリント範囲)(Keys.Shift Or Keys.F1),
                     Function()
                         Dim frm = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "担当者" And f.Visible)

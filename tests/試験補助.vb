@@ -97,18 +97,46 @@ Public Module 試験補助
         Return True
     End Function
 
-    '************************************************************************************************
-    '　機能　　　：画面へキーを送る（人が押すのと同じくフォーカスのあるコントロールへ）
-    '************************************************************************************************
-    Public Sub subキー(ByVal frm As Form, ByVal keyData As Keys)
-        frm.Activate()
-        SendKeys.SendWait(KeysToSendKeys(keyData))
-    End Sub
+    '　開いている画面でキーを押す（Return は確定ボタン、Tab は次の項目へ。手順を戻してから押す：モーダル画面の中でも次へ進めるように）
+    Public Function fncキー(Of T As Form)(ByVal key As Keys) As Func(Of Boolean)
+        Return Function()
+                   Dim frm As T = fnc画面(Of T)()
+                   If frm Is Nothing OrElse fncメッセージ() IsNot Nothing Then Return False
+                   If TypeOf frm Is Frmプリント範囲.mFrmプリント範囲 AndAlso fnc画面(Of Frmプリント範囲.mFrm選択)() IsNot Nothing Then Return False
+                   frm.BeginInvoke(New MethodInvoker(
+                       Sub()
+                           If key = Keys.Return Then
+                               CType(frm.AcceptButton, Button).PerformClick()
+                           ElseIf key = Keys.Tab Then
+                               frm.SelectNextControl(frm.ActiveControl, True, True, True, True)
+                           Else
+                               GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {New KeyEventArgs(key)})
+                           End If
+                       End Sub))
+                   Return True
+               End Function
+    End Function
 
-    Private Function KeysToSendKeys(ByVal keyData As Keys) As String
-        Dim strKey As String = "{" & (keyData And Keys.KeyCode).ToString.ToUpper & "}"
-        If (keyData And Keys.Shift) = Keys.Shift Then strKey = "+" & strKey
-        Return strKey
+    '　選択画面（型 T）で行をチェックして確定
+    Public Function fnc選択確定(Of T As Frmプリント範囲.mFrm選択)(ByVal ParamArray intRow() As Integer) As Func(Of Boolean)
+        Return Function()
+                   Dim frm = fnc画面(Of T)()
+                   If frm Is Nothing Then Return False
+                   For Each I As Integer In intRow
+                       frm.lst選択.SetItemChecked(I, True)
+                   Next
+                   Return fncキー(Of T)(Keys.Return)()
+               End Function
+    End Function
+
+    '　メッセージボックスの本文を確かめて閉じる
+    Public Function fncメッセージ確認(ByVal strMsg As String) As Func(Of Boolean)
+        Return Function()
+                   Dim str As String = Nothing
+                   If Not fncメッセージ閉じる(str) Then Return False
+                   Assert.Equal(strMsg, str)
+                   Return True
+               End Function
     End Function
 
     '　プログラムが読む初期設定ファイル（Application.StartupPath は試験ホストのフォルダ：試験出力の INI を初回に写す）
