@@ -2015,9 +2015,9 @@ Public Class mFrmSK5999
         Dim dRowFind As DataRow
         Dim itemobj(1) As Object
 
-        ' TENPOJAN_COUNT fills the MAKER part of the key. The pair must follow the key order of
+        ' TENPOJAN_MAKER fills the MAKER part of the key. The pair must follow the key order of
         ' subHINBANDataTable_Set.
-        gItemData.intMaker = CInt(dROW("TENPOJAN_COUNT"))
+        gItemData.intMaker = CInt(dROW("TENPOJAN_MAKER"))
         gItemData.strHINBAN = CStr(dROW("TENPOJAN_HINBAN")).Trim
 
         itemobj(0) = gItemData.intMaker         '
