@@ -44,6 +44,8 @@ Namespace Frmプリント範囲
         '　項目番号（1 店舗 3 日付 6 部門 14 レポート 19 季節 20 年月日）ごとの From/To
         Dim mint項目() As Integer = {1, 3, 6, 14, 19, 20}
         Dim mtxt(,) As NnsTextBox.NnsTextBox
+        Dim mint選択回数 As Integer                    ' 選択画面を開いた回数
+        Dim mblnClick無視 As Boolean
 
         Public Sub New()
             ClientSize = New Size(1000, 690)
@@ -187,7 +189,9 @@ Namespace Frmプリント範囲
             CntFP.mcntFPstrMsg = gudt項目Data(fnc項目(sender)).mstrMemo1.Trim
             CntFP.cntsubFP_Disp(5)
             RaiseEvent Frmプリント範囲_TxtIn(CInt(sender.Tag))
+            Dim intCnt As Integer = mint選択回数
             RaiseEvent Frmプリント範囲_Got(CInt(sender.Tag))
+            mblnClick無視 = mint選択回数 <> intCnt          ' Got で選択画面を開いた時、続くクリックでは開かない
         End Sub
 
         '***  フォーカス喪失：チェック（中止時は省略）、エラーならフォーカスを留める、Lost 通知
@@ -210,6 +214,10 @@ Namespace Frmプリント範囲
 
         '***  選択項目のクリックで選択画面を開く
         Private Sub subTxt_Click(ByVal sender As Object, ByVal e As EventArgs)
+            If mblnClick無視 Then
+                mblnClick無視 = False
+                Exit Sub
+            End If
             Select Case CInt(sender.Tag)
                 Case 101 : Sub店舗自由選択()
                 Case 102 : Sub部門自由選択()
@@ -300,16 +308,20 @@ Namespace Frmプリント範囲
 
         '***  選択画面の表示（季節は名称マスタの MAIN = 季節項目のホーム）
         Public Sub Sub店舗自由選択()
+            mint選択回数 += 1
             gFrm店舗選択.sub選択(Me)
         End Sub
         Public Sub Sub部門自由選択()
+            mint選択回数 += 1
             gFrm部門選択.sub選択(Me)
         End Sub
         Public Sub Sub季節自由選択()
+            mint選択回数 += 1
             gFrm季節選択.mintMain = gudt項目Data(19).mintHome
             gFrm季節選択.sub選択(Me)
         End Sub
         Public Sub Subメーカー自由選択()
+            mint選択回数 += 1
             gFrmメーカー選択.sub選択(Me)
         End Sub
     End Class
