@@ -1845,7 +1845,31 @@ Public Class mFrmSK5999
     End Function
 
     Private Function fncCSV_Write_Item() As Boolean
-
+        ' One line per ranked row: the first 16 report values, the first three in the title order.
+        Dim dRow As DataRow
+        Dim strV() As String
+        Dim strItem As String
+        Dim I As Integer
+        For Each dRow In gdtbMain.Rows
+            strV = fnc帳票行_Get(dRow)
+            If gintRbn3_Type = 1 Then
+                strItem = strV(0) & "," & strV(1) & "," & strV(2) & ","
+            Else
+                strItem = strV(1) & "," & strV(2) & "," & strV(0) & ","
+            End If
+            For I = 3 To 15
+                strItem = strItem & strV(I) & ","
+            Next I
+            If Not gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strItem) Then
+                With gobjCommDB
+                    If .FncGET_MSG(20, 20) Then     ' 20:CSV書き込み処理を中止しました。
+                        MsgBox(.mstrMsg_1)
+                    End If
+                End With
+                Return False
+            End If
+        Next
+        Return True
     End Function
 
 
