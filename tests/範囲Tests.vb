@@ -51,6 +51,25 @@ Public Class 範囲Tests
     End Sub
 
     <Fact>
+    Public Sub 入力中の誤った日付は項目を離れずにF5でも拒否される()
+        sub起動(fnc選択確定(Of mFrm店舗選択)(0),
+                Function()
+                    Dim frm = fnc範囲()
+                    If frm Is Nothing OrElse fnc画面(Of mFrm店舗選択)() IsNot Nothing Then Return False
+                    frm.txt日付From.Focus()
+                    frm.txt日付From.Text = "2026/12/1620261215"
+                    Return fncキー(Of mFrmプリント範囲)(Keys.F5)()
+                End Function,
+                Function()
+                    Dim frm = fnc範囲()
+                    If frm.CntFP.mcntFPstrMsg <> "エラーによりFunction処理禁止です。" Then Return False
+                    Assert.True(frm.mblnERR_On)
+                    Return True
+                End Function,
+                fncキー(Of mFrmプリント範囲)(Keys.F1))
+    End Sub
+
+    <Fact>
     Public Sub 誤った日付はエラーとなりF5は拒否される()
         sub起動(fnc選択確定(Of mFrm店舗選択)(0),
                 Function()

@@ -275,6 +275,8 @@ Namespace Frmプリント範囲
                 Case 13
                     Call sub担当者変更()
                 Case Else
+                    ' 入力中の項目は離れた時と同じくチェック（フッターのキーはフォーカスを取らない）
+                    If intKey <> 1 AndAlso TypeOf ActiveControl Is NnsTextBox.NnsTextBox Then subTxt_Validating(ActiveControl, New System.ComponentModel.CancelEventArgs)
                     RaiseEvent Frmプリント範囲_Out(intKey)
             End Select
         End Sub
