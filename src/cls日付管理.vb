@@ -48,7 +48,8 @@ Public Class cls日付管理
         Return New Date(dtmMonth.Year, dtmMonth.Month, mint締日)
     End Function
 
-    Private Function fnc日付(ByVal intDate As Integer) As Date
+    '　yyyymmdd → 日付
+    Public Shared Function fnc日付(ByVal intDate As Integer) As Date
         Return New Date(intDate \ 10000, intDate \ 100 Mod 100, intDate Mod 100)
     End Function
 End Class

@@ -11,7 +11,7 @@ Public Module mdl帳票
         Dim dec粗利 As Decimal = d("U_URKEI") - d("U_DKEI")
         Dim dRowB As DataRow = gdtbBumon.Rows.Find(dRow("BUMON"))
         Dim lng日数 As Long = 0
-        If d("SSDATE") > 0 Then lng日数 = DateDiff(DateInterval.Day, fnc日付(CInt(d("SSDATE"))), fnc日付(gintMainDate))
+        If d("SSDATE") > 0 Then lng日数 = DateDiff(DateInterval.Day, cls日付管理.fnc日付(CInt(d("SSDATE"))), cls日付管理.fnc日付(gintMainDate))
 
         Return {Format(d("T_LANK"), "0"), Format(d("U_LANK"), "0"),
             dRow("BUMON") & If(dRowB Is Nothing, "", " " & CStr(dRowB("NM"))),
@@ -30,10 +30,5 @@ Public Module mdl帳票
     '***  割算（０除算は０）
     Private Function fnc割(ByVal dec1 As Decimal, ByVal dec2 As Decimal) As Decimal
         Return If(dec2 = 0, 0D, dec1 / dec2)
-    End Function
-
-    '***  yyyymmdd → 日付
-    Private Function fnc日付(ByVal intDate As Integer) As Date
-        Return DateSerial(intDate \ 10000, intDate \ 100 Mod 100, intDate Mod 100)
     End Function
 End Module
