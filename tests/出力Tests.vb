@@ -125,8 +125,7 @@ Public Class 出力Tests
                          Function()
                              If fnc画面(Of mFrmRptPrint)() Is Nothing Then Return False
                              Assert.Equal({20261206, 20261212}, {gintS_Date, gintE_Date})
-                             fnc画面(Of mFrmRptPrint)().Close()
-                             Return True
+                             Return fnc閉じる(fnc画面(Of mFrmRptPrint)())
                          End Function))
         Assert.Contains("<Xml週開始曜日>1</Xml週開始曜日>", strIni)
     End Sub

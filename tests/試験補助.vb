@@ -64,8 +64,15 @@ Public Module 試験補助
     Public Function fnc全画面閉じる() As Boolean
         Dim frms As List(Of Form) = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso Not TypeOf f Is mFrmSK5999).ToList
         If frms.Count = 0 Then Return True
-        frms.Last.Close()
-        Return frms.Count = 1
+        Return fnc閉じる(frms.Last) AndAlso frms.Count = 1
+    End Function
+
+    '　画面を閉じる（Close は他のモーダル画面がアクティブの間は効かない：ウィンドウマネージャーが切り替えるまで待つ）
+    Public Function fnc閉じる(ByVal frm As Form) As Boolean
+        Dim act As Form = Form.ActiveForm
+        If act IsNot Nothing AndAlso act IsNot frm AndAlso act.Modal Then Return False
+        frm.Close()
+        Return True
     End Function
 
     '************************************************************************************************
@@ -93,8 +100,7 @@ Public Module 試験補助
     Public Function fncメッセージ閉じる(ByRef strMsg As String) As Boolean
         strMsg = fncメッセージ()
         If strMsg Is Nothing Then Return False
-        Application.OpenForms.Cast(Of Form).Last(Function(f) f.GetType.Name = "MessageBoxForm").Close()
-        Return True
+        Return fnc閉じる(Application.OpenForms.Cast(Of Form).Last(Function(f) f.GetType.Name = "MessageBoxForm"))
     End Function
 
     '　開いている画面でキーを押す（Return は確定ボタン、Tab は次の項目へ。手順を戻してから押す：モーダル画面の中でも次へ進めるように）

@@ -46,8 +46,7 @@ Public Class 集計Tests
                     Assert.Equal(strRows, gdtbMain.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r("BUMON"), r("HINBAN"), r("U_LANK"), CLng(r("U_KOSU")), CLng(r("U_URKEI")))).ToArray)
                     Assert.Equal(Enumerable.Range(1, strRows.Length).ToArray, gdtbMain.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("T_LANK"))).ToArray)
                     chk(gdtbMain)
-                    frm.Close()
-                    Return True
+                    Return fnc閉じる(frm)
                 End Function}
     End Function
 

@@ -87,7 +87,7 @@ Namespace Frm集計明細
                 gudtOutTable_1 = New DataTable
                 gblnCancel = True
             End Try
-            Close()
+            DialogResult = DialogResult.Cancel      ' Close は他のモーダル画面がアクティブの間（ウィンドウマネージャーの切替前）は閉じないため
         End Sub
 
         '*** SELECT 作成（元表毎の副問合せを UNION ALL し、キーで合計）
