@@ -112,7 +112,7 @@ Public Class 出力Tests
     ' 週開始を月曜(2)から日曜(1)に変えると、12/10(木) の週は 12/07–12/13 から 12/06–12/12 になる
     <Fact>
     Public Sub 日時設定の週開始曜日は次の集計と終了時の保存に効く()
-        Dim strIni As String = fnc実行(fnc条件(True, fncキー(Of mFrmプリント範囲)(Keys.Shift Or Keys.F5),
+        Dim strIni As String = fnc実行(fnc条件(True, fncキー(Of mFrmプリント範囲)(Keys.ShiftKey Or Keys.Shift), fncキー(Of mFrmプリント範囲)(Keys.Shift Or Keys.F5),
                          Function()
                              Dim frm = fnc画面(Of FrmSK5999_設定)()
                              If frm Is Nothing Then Return False
@@ -120,6 +120,12 @@ Public Class 出力Tests
                              Assert.Equal("月曜日", cmb.Text)
                              cmb.SelectedIndex = 0
                              Return fncキー(Of FrmSK5999_設定)(Keys.Return)()
+                         End Function,
+                         Function()
+                             If fnc画面(Of FrmSK5999_設定)() IsNot Nothing Then Return False
+                             Dim frm = fnc画面(Of mFrmプリント範囲)()
+                             Assert.Equal("F1" & vbCrLf & "終了", frm.CntFP.Controls.OfType(Of Label).First(Function(l) Equals(l.Tag, 1)).Text)   ' Shift は日時設定で離された
+                             Return True
                          End Function,
                          fncキー(Of mFrmプリント範囲)(Keys.F5),
                          Function()

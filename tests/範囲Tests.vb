@@ -136,6 +136,7 @@ Public Class 範囲Tests
         Dim bytSave() As Byte = IO.File.ReadAllBytes(gstr初期設定)
         Try
             sub起動(fnc選択確定(Of mFrm店舗選択)(),
+                    fncキー(Of mFrmプリント範囲)(Keys.ShiftKey Or Keys.Shift),
                     fncキー(Of mFrmプリント範囲)(Keys.Shift Or Keys.F1),
                     Function()
                         Dim frm = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "担当者" And f.Visible)
@@ -147,6 +148,7 @@ Public Class 範囲Tests
                         Dim frm = fnc範囲()
                         If frm.glngIni担当者 <> 42 Then Return False
                         Assert.Equal("00042", frm.CntHP.mcntHP_NAME(8))
+                        Assert.Equal("F1" & vbCrLf & "終了", frm.CntFP.Controls.OfType(Of Label).First(Function(l) Equals(l.Tag, 1)).Text)   ' Shift は担当者の画面で離された
                         Return True
                     End Function,
                     fncキー(Of mFrmプリント範囲)(Keys.F1))

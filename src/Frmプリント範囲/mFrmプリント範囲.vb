@@ -279,6 +279,8 @@ Namespace Frmプリント範囲
                     If intKey <> 1 AndAlso TypeOf ActiveControl Is NnsTextBox.NnsTextBox Then subTxt_Validating(ActiveControl, New System.ComponentModel.CancelEventArgs)
                     RaiseEvent Frmプリント範囲_Out(intKey)
             End Select
+            ' Shift キーのダイアログ（担当者・日時設定）の中で Shift が離されるため、閉じた後は 1-12 を表示
+            If intKey > 12 Then CntFP.mblnShift = False : CntFP.cntsubFP_Disp(1)
         End Sub
 
         '***  担当者変更：入力コードを担当者マスタで確認し、ヘッダーへ表示
