@@ -229,6 +229,7 @@ Public Class mFrmSK5999
         ' アイテム別売上スピード一覧表処理
         '=========================================
         Call subXml_画面定義_Read()                         ' コントロール設定処理
+        If IsDisposed Then Exit Sub                         ' 画面定義が読めずに閉じた時
 
         Call gobjSystm.subシステム_Clear_All()              ' システムマスタの読込み
         With gobjSystm
@@ -255,6 +256,7 @@ Public Class mFrmSK5999
         ' Wires the range form, shares the definition arrays with it, and sets its header and
         ' function keys. It then reads the master indexes and shows the range form modally; this
         ' form closes when that returns.
+        If IsDisposed Then Exit Sub                         ' 画面定義が読めずに閉じた時
         Dim I As Integer
         Dim obj As Frmプリント範囲.mFrmプリント範囲
         obj = gFrmプリント範囲
@@ -567,6 +569,7 @@ Public Class mFrmSK5999
                 ' ファイルを閉じる
 
                 sr.Close()
+                Me.Enabled = True                   ' Mono は無効のフォームを閉じないため
                 Me.Close()
 
                 Exit Sub

@@ -73,4 +73,32 @@ Public Class 共通Tests
                     Return True
                 End Function, AddressOf fnc全画面閉じる)
     End Sub
+
+    '　画面定義ファイル：読める時は組込み定義に代わり（店舗の見出しを変えて確かめる）、壊れていればメッセージ 90 で終わる
+    <Fact>
+    Public Sub 画面定義ファイルは組込み定義に代わり壊れていれば終了する()
+        Dim strFile As String = IO.Path.Combine(IO.Path.GetDirectoryName(gstr初期設定), "SK5999_売上履歴問合せ.xml")
+        Dim sjis As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
+        Try
+            sub起動(Function()
+                        If fnc画面(Of Frmプリント範囲.mFrmプリント範囲)() Is Nothing Then Return False
+                        Dim xml As mFrmSK5999.XmlData = Application.OpenForms.OfType(Of mFrmSK5999).Last.mXml画面定義
+                        xml.Xml店舗 = xml.Xml店舗.Replace("店舗コード*:", "店舗番号*:")
+                        Using sw As New IO.StreamWriter(strFile, False, sjis)
+                            Call New Xml.Serialization.XmlSerializer(GetType(mFrmSK5999.XmlData)).Serialize(sw, xml)
+                        End Using
+                        Return True
+                    End Function, AddressOf fnc全画面閉じる)
+            sub起動(Function()
+                        Dim frm = fnc画面(Of Frmプリント範囲.mFrmプリント範囲)()
+                        If frm Is Nothing Then Return False
+                        Assert.Contains("店舗番号*:", frm.Controls.OfType(Of Label).Select(Function(l) l.Text))
+                        Return True
+                    End Function, AddressOf fnc全画面閉じる)
+            IO.File.WriteAllText(strFile, "<XmlData><Xml店舗>", sjis)
+            sub起動(fncメッセージ確認("画面定義ファイルが読み込めません。"))     ' 閉じるとプログラムが終わる
+        Finally
+            IO.File.Delete(strFile)
+        End Try
+    End Sub
 End Class
