@@ -136,4 +136,39 @@ Public Class 集計Tests
         steps.Add(fncキー(Of mFrmプリント範囲)(Keys.F1))
         sub起動(steps.ToArray)
     End Sub
+
+    '　品目が 10000 件を超える取得では四つの索引を作り直す（作り直すと relfilenode が変わる）
+    <Fact>
+    Public Sub 品目が一万件を超えると索引を再構築する()
+        Dim strIdx As String = "SELECT string_agg(relfilenode::text, ',' ORDER BY relname) FROM pg_class WHERE relname IN ('zaitz_idx_4', 'sitzm_idx_4', 'idotz_idx_4', 'urtzm_idx_4')"
+        Dim strConn As String = Nothing
+        Dim strBefore() As String = Nothing
+        Dim steps As New List(Of Func(Of Boolean))(fnc条件())
+        steps.Add(Function()
+                      strConn = gobjCommDB.mcnnMate.ConnectionString
+                      Call New OracleCommand("INSERT INTO syohn SELECT 1, 1, 'X' || g, 10, 101, 'X-1', '試験', 1, 1, 100, 50, 20260101 FROM generate_series(1, 10000) g", gobjCommDB.mcnnMate).ExecuteNonQuery()
+                      strBefore = CStr(New OracleCommand(strIdx, gobjCommDB.mcnnMate).ExecuteScalar()).Split(","c)
+                      Return True
+                  End Function)
+        steps.Add(fncキー(Of mFrmプリント範囲)(Keys.F5))
+        steps.Add(Function()
+                      Dim frm = fnc画面(Of mFrmRptPrint)()
+                      If frm Is Nothing Then Return False
+                      Assert.Equal(10016, Application.OpenForms.OfType(Of mFrmSK5999).Last.mintSyohn_Co)
+                      Dim strAfter() As String = CStr(New OracleCommand(strIdx, gobjCommDB.mcnnMate).ExecuteScalar()).Split(","c)
+                      Assert.All(Enumerable.Range(0, 4), Sub(I) Assert.NotEqual(strBefore(I), strAfter(I)))
+                      Return fnc閉じる(frm)
+                  End Function)
+        steps.Add(fncキー(Of mFrmプリント範囲)(Keys.F1))
+        Try
+            sub起動(steps.ToArray)
+        Finally
+            If strConn IsNot Nothing Then
+                Dim cnn As New OracleConnection(strConn)
+                cnn.Open()
+                Call New OracleCommand("DELETE FROM syohn WHERE jan LIKE 'X%'; DELETE FROM tanakan WHERE jan LIKE 'X%'", cnn).ExecuteNonQuery()
+                cnn.Close()
+            End If
+        End Try
+    End Sub
 End Class
