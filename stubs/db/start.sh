@@ -7,10 +7,9 @@ D=/tmp/sk5999-pg
 P="-h 127.0.0.1 -p 5499"
 $BIN/pg_isready -q $P && exit 0
 cd /tmp
-if [ ! -f $D/PG_VERSION ]; then
-  mkdir -p $D && chown postgres $D && chmod 700 $D
-  runuser -u postgres -- $BIN/initdb -D $D -A trust -U postgres -E UTF8 --no-locale >/dev/null
-fi
+# Not reachable here: a folder left by an earlier server (its lock file naming a live process of another run) is thrown away
+rm -rf $D && mkdir -p $D && chown postgres $D && chmod 700 $D
+runuser -u postgres -- $BIN/initdb -D $D -A trust -U postgres -E UTF8 --no-locale >/dev/null
 runuser -u postgres -- $BIN/pg_ctl -s -D $D -l $D/log -w start \
   -o "-c listen_addresses=127.0.0.1 -p 5499 -c unix_socket_directories=''"
 if [ -z "$(psql $P -U postgres -tAc "SELECT 1 FROM pg_database WHERE datname='sk5999'")" ]; then
