@@ -12,10 +12,6 @@ rm -rf $D && mkdir -p $D && chown postgres $D && chmod 700 $D
 runuser -u postgres -- $BIN/initdb -D $D -A trust -U postgres -E UTF8 --no-locale >/dev/null
 runuser -u postgres -- $BIN/pg_ctl -s -D $D -l $D/log -w start \
   -o "-c listen_addresses=127.0.0.1 -p 5499 -c unix_socket_directories=''"
-if [ -z "$(psql $P -U postgres -tAc "SELECT 1 FROM pg_database WHERE datname='sk5999'")" ]; then
-  psql $P -U postgres -qc "CREATE ROLE sk5999 LOGIN PASSWORD 'sk5999'" 2>/dev/null || true
-  psql $P -U postgres -qc "CREATE DATABASE sk5999 OWNER sk5999"
-fi
-if [ -z "$(psql $P -U sk5999 -d sk5999 -tAc "SELECT to_regclass('msgmf')")" ]; then
-  psql $P -U sk5999 -d sk5999 -q -v ON_ERROR_STOP=1 -1 -f "$ROOT/db/schema.sql" -f "$ROOT/stubs/db/sample.sql"
-fi
+psql $P -U postgres -qc "CREATE ROLE sk5999 LOGIN PASSWORD 'sk5999'"
+psql $P -U postgres -qc "CREATE DATABASE sk5999 OWNER sk5999"
+psql $P -U sk5999 -d sk5999 -q -v ON_ERROR_STOP=1 -1 -f "$ROOT/db/schema.sql" -f "$ROOT/stubs/db/sample.sql"
