@@ -2915,7 +2915,7 @@ Public Class mFrmSK5999
         If gudt項目Data(20).mintFlag = 1 Then
             ' Slashes are removed before conversion. From 0 with To 99999999 adds no date
             ' condition.
-            If CLng(Replace(gFrmプリント範囲.txt年月日From.Text, "/", "")) = 0 And CLng(Replace(gFrmプリント範囲.txt年月日To.Text, "/", "")) >= 999 Then
+            If CLng(Replace(gFrmプリント範囲.txt年月日From.Text, "/", "")) = 0 And CLng(Replace(gFrmプリント範囲.txt年月日To.Text, "/", "")) >= 99999999 Then
             Else
                 obj.gPara基本(35).blnWhereFlag = True
                 obj.gPara基本(35).lngFrom = CLng(Replace(gFrmプリント範囲.txt年月日From.Text, "/", ""))

@@ -77,6 +77,12 @@ Public Class 集計Tests
         steps.AddRange(fnc表示({"rbn1_1", "rbn2_1"},
             {"10,A-1001,1,16,94400", "30,A-3001,1,16,42920", "10,A-1002,2,12,57600", "30,A-3002,2,12,22800"},
             Sub(dtb) Assert.Equal("3480,4,11600,24,66120", fnc値(dtb, "A-3001", "U_UNEBIK", "1W_KOSU", "1W_URKEI", "0W_KOSU", "0W_URKEI"))))
+        '　最初仕入日 0～2026/06/01：終わりの日付で絞る
+        steps.Add(Function()
+                      fnc範囲().txt年月日To.Text = "2026/06/01"
+                      Return True
+                  End Function)
+        steps.AddRange(fnc表示({"rbn2_3", "rbn3_1"}, {"10,A-1003,1,78,1532520", "10,A-1002,2,62,297600"}, Sub(dtb) Return))
         steps.Add(fncキー(Of mFrmプリント範囲)(Keys.F1))
         sub起動(steps.ToArray)
     End Sub
