@@ -519,7 +519,7 @@ Public Class mFrmSK5999
                 .Connection = mcnnMate
             End With
             mcmdMate.Transaction = mtrnOracle                   ' トランザクション開始以後に処理をすること
-            Dim intRec As Integer = mcmdMate.ExecuteNonQuery
+            mcmdMate.ExecuteNonQuery()
 
             Return True
 
@@ -548,7 +548,6 @@ Public Class mFrmSK5999
     ''' definitions are used. A file that cannot be read shows message 90 and closes the form.
     ''' </summary>
     Private Sub subXml_画面定義_Read()
-        Dim strXml As String
         mstrXml画面定義_File = gstrAPL_PATH & mstr画面定義_File
 
         If System.IO.File.Exists(mstrXml画面定義_File) Then
@@ -1325,8 +1324,6 @@ Public Class mFrmSK5999
         ' number of weeks before the base date: 0 for the week of gintMainDate, up to 3.
         Fnc週売上_Get = True
 
-        Dim strSQL As String
-
         ' 基準日から指定週数前の日付を求める
         Dim dtmWorkDate As Date
         Dim intWorkDate As Integer
@@ -1488,7 +1485,6 @@ Public Class mFrmSK5999
 #Region "テスト表示処理"
 
     Public Sub gFrmプリント範囲_TxtIn(ByVal e As Integer)
-        Dim intIndex As Integer = e
     End Sub
 
     Public Sub gFrmプリント範囲_ShownGo()
@@ -1522,11 +1518,6 @@ Public Class mFrmSK5999
         obj = Nothing
     End Sub
     Public Sub gFrmプリント範囲_TxtChg(ByVal e As Integer)
-        Dim obj As Frmプリント範囲.mFrmプリント範囲
-        obj = gFrmプリント範囲
-        Dim intIndex As Integer = e
-
-        obj = Nothing
     End Sub
     Public Sub gFrmプリント範囲_Lost(ByVal e As Integer)
         Dim obj As Frmプリント範囲.mFrmプリント範囲
@@ -1538,7 +1529,6 @@ Public Class mFrmSK5999
         If obj.mblnChk_Cancel Then
             '　キャンセルの時は、チェック処理をしない  
         Else
-            Dim intIndex As Integer = e
             '------------------------------------------------------------------------------
             ' 名称表示 
             '------------------------------------------------------------------------------
@@ -1672,9 +1662,6 @@ Public Class mFrmSK5999
     ' 戻値:なし
     '************************************************************************************************
     Private Sub sub表示実行()
-        Dim Goukei As Long
-        Goukei = 0
-
     End Sub
 
     ''' <summary>
@@ -1682,7 +1669,6 @@ Public Class mFrmSK5999
     ''' the data rows. Status 0 means ready; 1, 2 and any other value only show their message.
     ''' </summary>
     Private Sub subＣＳＶ書出処理()
-        Dim strMsg As String
         With gobjCommDB
             If .FncGET_MSG(26, 26) Then
                 ' 現在データーをＣＳＶ書出でよろしいですか？
@@ -1704,13 +1690,8 @@ Public Class mFrmSK5999
 
         gobjCommDB.pfcCSV_Write_Main()                                              ' CSVファイル出力名取得
 
-        Dim strCSV_Write_File_Name As String
-        strCSV_Write_File_Name = gobjCommDB.mstrCSV_Write_File_Name
-
         Dim intCSV_Write_Status As Integer
         intCSV_Write_Status = gobjCommDB.mintCSV_Write_Status
-
-        Dim intCSV_Write_Records As Integer         ' 出力レコード数
 
         If intCSV_Write_Status = 0 Then
             ' 出力準備完了
@@ -2088,10 +2069,8 @@ Public Class mFrmSK5999
     Private Sub subhinban_UpDate(ByVal RowFind As DataRow, ByVal dROW As DataRow)
         ' 初回売上日付
         Dim intSSDATE As Integer
-        Dim intESDATE As Integer      '。終わりの日付はない　が作業エリア
 
         intSSDATE = CInt(RowFind.Item("SSDATE"))
-        intESDATE = CInt(RowFind.Item("ESDATE"))
         Dim intUKEI As Integer
         intUKEI = CInt(dROW.Item("TENPOJAN_UKEI_S"))
 
@@ -2569,7 +2548,6 @@ Public Class mFrmSK5999
     Private Sub gFrmプリント範囲_Out(ByVal e As Integer)
         ' Handles the function keys of the range form: 17 settings, 1 exit, 5 show, 6 print, 7
         ' PDF, 8 CSV. Keys 5 to 8 first check the inputs and run the full fetch.
-        Dim objButton As Integer
         ' A new report form is created for each call, and it is shown at most once.
         Dim objRptFrm As New mFrmRptPrint
         Dim intXXX As Integer
@@ -2663,9 +2641,7 @@ Public Class mFrmSK5999
                         End If
 
                     Else
-                        With gobjCommDB
-                            gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
-                        End With
+                        gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
                         obj.CntFP.cntsubFP_Disp(5)           ' メッセージ更新
                     End If
                 End If
@@ -2681,7 +2657,6 @@ Public Class mFrmSK5999
         End Select
 
         obj = Nothing
-        e = 0
 
     End Sub
 
@@ -3010,7 +2985,6 @@ Public Class mFrmSK5999
     Private Sub sub店舗_範囲_To_集計()
 
         Dim intI As Integer         '　数値番号
-        Dim intCo As Integer
         Dim intCount As Integer
         Dim intTenpoMax As Integer
 
@@ -3044,7 +3018,6 @@ Public Class mFrmSK5999
     Private Sub sub部門_範囲_To_集計()
 
         Dim intI As Integer         '　　数値番号
-        Dim intCo As Integer
         Dim intCount As Integer
         Dim intBumonMax As Integer
         intBumonMax = gFrmプリント範囲.gFrm部門選択.mintBumon_Max
@@ -3075,7 +3048,6 @@ Public Class mFrmSK5999
 
 
         Dim intI As Integer         '　数値番号
-        Dim intCo As Integer
         Dim intCount As Integer
         Dim intSiireMax As Integer
 
@@ -3106,7 +3078,6 @@ Public Class mFrmSK5999
     Private Sub subメーカー_範囲_To_集計()
 
         Dim intI As Integer         '　数値番号
-        Dim intCo As Integer
         Dim intCount As Integer
         Dim intMAKERMax As Integer
 
@@ -3138,7 +3109,6 @@ Public Class mFrmSK5999
     Private Sub sub季節_範囲_To_集計()
 
         Dim intI As Integer         '　数値番号
-        Dim intCo As Integer
         Dim intCount As Integer
         Dim intKisetuMax As Integer
 
@@ -3179,13 +3149,8 @@ Public Class mFrmSK5999
 
         gobjCommDB.pfcCSV_Write_Main()            ' ファイル出力名取得
 
-        Dim strCSV_Write_File_Name As String
-        strCSV_Write_File_Name = gobjCommDB.mstrCSV_Write_File_Name
-
         Dim intCSV_Write_Status As Integer
         intCSV_Write_Status = gobjCommDB.mintCSV_Write_Status
-
-        Dim intCSV_Write_Records As Integer         ' 出力レコード数
 
         If intCSV_Write_Status = 0 Then
             ' 出力準備完了
