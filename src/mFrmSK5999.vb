@@ -236,7 +236,7 @@ Public Class mFrmSK5999
 
             ' Reads the system master row of the company. Its fiscal start and closing day feed
             ' the date ranges in Fncデータ取得実行.
-            .mudtSYSTM(0).mintKAISYA = CInt(gintIni会社)
+            .mudtSYSTM(0).mintKAISYA = gintIni会社
             Call .fncシステム_get()
         End With
         gint期首 = gobjSystm.mudtSYSTM(0).mintHAJIME
@@ -277,17 +277,13 @@ Public Class mFrmSK5999
         AddHandler obj.Frmプリント範囲_Chk2chg, AddressOf gFrmプリント範囲_Chk2Chg           ' CheckBox Change
         obj.mstr画面定義_File = mstr画面定義_File
 
-        ' Array assignment copies the reference. After the next line both forms use the same array
-        ' objects and see each other's changes.
-        ReDim obj.gudtCommandData(gudtCommandData.Length)          ' upd 2010/08/23
-        obj.gudtCommandData = gudtCommandData
-        ReDim obj.gudtチェックボックス項目Data(gudtチェックボックス項目Data.Length)
+        ' Array assignment copies the reference, so both forms use the same array objects and see
+        ' each other's changes.
+        obj.gudtCommandData = gudtCommandData          ' upd 2010/08/23
         obj.gudtチェックボックス項目Data = gudtチェックボックス項目Data
 
-        ReDim obj.gudtラジオボックス項目Data(gudtラジオボックス項目Data.Length)
         obj.gudtラジオボックス項目Data = gudtラジオボックス項目Data
 
-        ReDim obj.gudt項目Data(gudt項目Data.Length)
         obj.gudt項目Data = gudt項目Data
 
         ' Needs gudt項目Data, which was filled during Load; entry 0 is the title definition.
@@ -995,7 +991,7 @@ Public Class mFrmSK5999
         gdtbTenpo.Columns.Add("NM", GetType(String))
 
         With gobjTenpo                          ' インスタンス生成
-            .mintKAISYA = CInt(gintIni会社)     ' デフォルト設定
+            .mintKAISYA = gintIni会社          ' デフォルト設定
             Call .fncSQL_DataTable_Index_Get(gdtbTenpo)
         End With
 
@@ -1018,7 +1014,7 @@ Public Class mFrmSK5999
         gdtbSiire.Columns.Add("NM", GetType(String))
 
         With gobjSiire                          ' インスタンス生成
-            .mintKAISYA = CInt(gintIni会社)     ' デフォルト設定
+            .mintKAISYA = gintIni会社          ' デフォルト設定
             Call .fncSQL_DataTable_Index_Get(gdtbSiire)
         End With
 
@@ -1042,7 +1038,7 @@ Public Class mFrmSK5999
         gdtbTanto.Columns.Add("NM", GetType(String))
 
         With gobjTanto                          ' インスタンス生成
-            .mintKAISYA = CInt(gintIni会社)     ' デフォルト設定
+            .mintKAISYA = gintIni会社          ' デフォルト設定
             Call .fncSQL_DataTable_Index_Get(gdtbTanto)
         End With
 
@@ -1065,7 +1061,7 @@ Public Class mFrmSK5999
         gdtbBumon.Columns.Add("NM", GetType(String))
 
         With gobjBumon                          ' インスタンス生成  ' upd　2010/02/19  2011/03/16 
-            .mintKaisya = CInt(gintIni会社)
+            .mintKAISYA = gintIni会社
             Call .fncSQL_DataTable_Index_Get(gdtbBumon)
         End With
 
@@ -1091,7 +1087,7 @@ Public Class mFrmSK5999
         gdtbsname.Columns.Add("NM", GetType(String))
 
         With gobjSname                          ' インスタンス生成
-            .mintKaisya = CInt(gintIni会社)     ' デフォルト設定
+            .mintKAISYA = gintIni会社          ' デフォルト設定
             Call .fncSQL_DataTable_Index_Get(gdtbsname)
         End With
 
@@ -2550,7 +2546,6 @@ Public Class mFrmSK5999
         ' PDF, 8 CSV. Keys 5 to 8 first check the inputs and run the full fetch.
         ' A new report form is created for each call, and it is shown at most once.
         Dim objRptFrm As New mFrmRptPrint
-        Dim intXXX As Integer
 
         Dim obj As Frmプリント範囲.mFrmプリント範囲
         obj = gFrmプリント範囲
@@ -2630,10 +2625,9 @@ Public Class mFrmSK5999
                             End If
                         End With
                         gFrmプリント範囲.CntFP.cntsubFP_Disp(5)           ' メッセージ更新
-                        intXXX = subPDFFile_Out()
                         ' The report runs only when the file choice returned status 0. Other
                         ' statuses only show their message.
-                        If intXXX = 0 Then
+                        If subPDFFile_Out() = 0 Then
                             gintPrintType = 3
                             objRptFrm.ShowDialog()
                             objRptFrm = Nothing
