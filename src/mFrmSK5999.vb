@@ -80,7 +80,7 @@ Public Class mFrmSK5999
     ''' These flags make each picker open automatically at most once per run; nothing in this file
     ''' sets them back to False.
     ''' </summary>
-    Dim mblnkisetFree_Get As Boolean = False   ' 2008/09/10
+    Dim mblnKisetuFree_Get As Boolean = False   ' 2008/09/10
 
     '2017/04/03 ＳＱＬ文作成に使用（修正No.4073)
     Public mcnnMate As OracleClient.OracleConnection = New OracleClient.OracleConnection
@@ -440,13 +440,13 @@ Public Class mFrmSK5999
 
         ' 処理タイプ設定 2010/06/10
 
-        If gudtCommandData(1).mstrConnand = "" Then
+        If gudtCommandData(1).mstrCommand = "" Then
             ' Split of an empty command line still yields one empty field, so the first entry is
             ' "" and the type is 0.
             gint処理タイプ = 0
         Else
             ' Val reads leading digits only, so "2x" gives 2 and "x" gives 0.
-            gint処理タイプ = CInt(Val(gudtCommandData(1).mstrConnand))
+            gint処理タイプ = CInt(Val(gudtCommandData(1).mstrCommand))
         End If
 
 
@@ -755,10 +755,7 @@ Public Class mFrmSK5999
     ''' <summary>
     ''' Same field layout as the radio definitions.
     ''' </summary>
-    Private Sub subチェックボックス定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim i As Integer
-
-        i = intI
+    Private Sub subチェックボックス定義変換処理(ByVal strData() As String, ByVal i As Integer)
         gudtチェックボックス項目Data(i).mintFlag = CInt(strData(1))
         gudtチェックボックス項目Data(i).mstrGbxNm = strData(2)
         gudtチェックボックス項目Data(i).mintLocationX = CInt(strData(3))
@@ -796,10 +793,7 @@ Public Class mFrmSK5999
         gudtチェックボックス項目Data(i).mstrchkNm6 = strData(30).Trim
 
     End Sub
-    Private Sub subラジオボックス定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim i As Integer
-
-        i = intI
+    Private Sub subラジオボックス定義変換処理(ByVal strData() As String, ByVal i As Integer)
         gudtラジオボックス項目Data(i).mintFlag = CInt(strData(1))
         gudtラジオボックス項目Data(i).mstrGbxNm = strData(2)
         gudtラジオボックス項目Data(i).mintLocationX = CInt(strData(3))
@@ -844,11 +838,7 @@ Public Class mFrmSK5999
     ''' index, tab, home, order, note flag, note text, to-text flag, from, to, byte limit, copy flag
     ''' and two memos.
     ''' </summary>
-    Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim i As Integer
-
-        i = intI
-
+    Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal i As Integer)
         gudt項目Data(i).mstrName = strData(1)
         gudt項目Data(i).mintFlag = CInt(strData(2))
         gudt項目Data(i).mintKey = CInt(strData(3))
@@ -869,7 +859,7 @@ Public Class mFrmSK5999
         Else
             gudt項目Data(i).mintToTxtFlag = 0
         End If
-        If intI = 16 Then
+        If i = 16 Then
             gudt項目Data(i).mstrInitFrom = strData(13)
             gudt項目Data(i).mstrInitTo = strData(14).Trim
         Else
@@ -893,15 +883,15 @@ Public Class mFrmSK5999
         For j = 0 To strData.GetUpperBound(0)
             Select Case j
                 Case 0
-                    gudtCommandData(1).mstrConnand = strData(0)
+                    gudtCommandData(1).mstrCommand = strData(0)
                 Case 1
-                    gudtCommandData(2).mstrConnand = strData(1)
+                    gudtCommandData(2).mstrCommand = strData(1)
                 Case 2
-                    gudtCommandData(3).mstrConnand = strData(2)
+                    gudtCommandData(3).mstrCommand = strData(2)
                 Case 3
-                    gudtCommandData(4).mstrConnand = strData(3)
+                    gudtCommandData(4).mstrCommand = strData(3)
                 Case 4
-                    gudtCommandData(5).mstrConnand = strData(4)
+                    gudtCommandData(5).mstrCommand = strData(4)
             End Select
         Next j
 
@@ -909,11 +899,7 @@ Public Class mFrmSK5999
     ''' <summary>
     ''' Fields 1 to 30 become header names 1 to 30; field 0 is the placeholder.
     ''' </summary>
-    Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim i As Integer
-
-        i = intI
-
+    Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, ByVal i As Integer)
         gudt帳票ヘッダー項目Data(i).mstrHeaderNm1 = strData(1)            ' 帳票ヘッダー項目
         gudt帳票ヘッダー項目Data(i).mstrHeaderNm2 = strData(2)            ' 帳票ヘッダー項目
         gudt帳票ヘッダー項目Data(i).mstrHeaderNm3 = strData(3)            ' 帳票ヘッダー項目
@@ -1636,10 +1622,10 @@ Public Class mFrmSK5999
 
                 Case 105             ' UPD 2008/09/10 2009/06/17
                     ' upd 2009/09/02　２重処理回避
-                    If mblnkisetFree_Get = True Then
+                    If mblnKisetuFree_Get = True Then
                     Else
                         obj.Sub季節自由選択()
-                        mblnkisetFree_Get = True
+                        mblnKisetuFree_Get = True
                     End If
 
             End Select
@@ -1858,30 +1844,30 @@ Public Class mFrmSK5999
     ''' Maps 3, 2, 1 and 0 to A, B, C and Z when intType is 1, and to the lowercase letters
     ''' otherwise. Any other value gives an empty string, and (2, 3) returns "a".
     ''' </summary>
-    Private Function FncRANK_Nmae(ByVal intType As Integer, ByVal intRanku As Integer) As String
+    Private Function FncRANK_Name(ByVal intType As Integer, ByVal intRanku As Integer) As String
 
-        FncRANK_Nmae = ""
+        FncRANK_Name = ""
         If intType = 1 Then
             Select Case intRanku
                 Case 3
-                    FncRANK_Nmae = "A"
+                    FncRANK_Name = "A"
                 Case 2
-                    FncRANK_Nmae = "B"
+                    FncRANK_Name = "B"
                 Case 1
-                    FncRANK_Nmae = "C"
+                    FncRANK_Name = "C"
                 Case 0
-                    FncRANK_Nmae = "Z"
+                    FncRANK_Name = "Z"
             End Select
         Else
             Select Case intRanku
                 Case 3
-                    FncRANK_Nmae = "a"
+                    FncRANK_Name = "a"
                 Case 2
-                    FncRANK_Nmae = "b"
+                    FncRANK_Name = "b"
                 Case 1
-                    FncRANK_Nmae = "c"
+                    FncRANK_Name = "c"
                 Case 0
-                    FncRANK_Nmae = "z"
+                    FncRANK_Name = "z"
             End Select
         End If
     End Function

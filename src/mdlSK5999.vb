@@ -80,7 +80,7 @@ Public Module mdlSK5999
 
     '　コマンドライン
     Public Structure udtCommandData
-        Dim mstrConnand As String
+        Dim mstrCommand As String
     End Structure
 
     '　集計キー
